@@ -294,7 +294,7 @@ Public Class SetupInfo
             If _InstallDate = Nothing Then Throw New Exception("インストール年月日が指定されていません。")         'エラー発生
 
             '既に入力されていれば上書きしない
-            If bolRewrite Or regGetInstallDate() = Nothing Then Registry.SetValue(_createSubKey, "InstallDate", _InstallDate, _
+            If bolRewrite Or regGetInstallDate() = Nothing Then Registry.SetValue(_createSubKey, "InstallDate", _InstallDate.ToString, _
                                           Win32.RegistryValueKind.String)
 
 
