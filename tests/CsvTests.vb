@@ -1,0 +1,42 @@
+Imports System.IO
+Imports System.Text
+
+Public Class CsvTests
+
+    Private Shared ReadOnly objSjis As Encoding = Encoding.GetEncoding("shift-jis")
+
+    ''' <summary>
+    ''' 2行の表を書き出し、Shift-JISのバイト列として読み戻す
+    ''' </summary>
+    Private Shared Function WriteAndRead(ByVal bolDoubleQuotationFlg As Boolean) As Byte()
+        Dim objTable As New DataTable()
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), "csv" & Guid.NewGuid().ToString("N"))
+        objTable.Columns.Add("Name")
+        objTable.Columns.Add("Note")
+        objTable.Rows.Add("日本", "a,b")
+        objTable.Rows.Add(" x ", "y")
+        Assert.True(Csv.WriteCSVFile(strDir, "out.csv", objTable, "名前,備考", True, bolDoubleQuotationFlg))
+        Return File.ReadAllBytes(Path.Combine(strDir, "out.csv"))
+    End Function
+
+    Private Shared Function Lines(ByVal ParamArray strLines() As String) As Byte()
+        Return objSjis.GetBytes(String.Join(Environment.NewLine, strLines) & Environment.NewLine)
+    End Function
+
+    <Fact>
+    Public Sub WriteCSVFile_WritesShiftJisWithHeader()
+        Assert.Equal(Lines("名前,備考", "日本,""a,b""", "x,y"), WriteAndRead(False))
+    End Sub
+
+    <Fact>
+    Public Sub WriteCSVFile_QuotesEveryFieldWhenAsked()
+        Assert.Equal(Lines("名前,備考", """日本"",""a,b""", """x"",""y"""), WriteAndRead(True))
+    End Sub
+
+    <Fact>
+    Public Sub WriteCSVFile_RejectsEmptyTable()
+        Dim objEx As Exception = Assert.Throws(Of Exception)(Function() Csv.WriteCSVFile(Path.GetTempPath(), "empty.csv", New DataTable(), "", True))
+        Assert.Equal("CSVファイルの作成対象となるデータが存在しませんでした。", objEx.Message)
+    End Sub
+
+End Class
