@@ -3,9 +3,9 @@ export MONO_IOMAP := all
 export MONO_REGISTRY_PATH := $(CURDIR)/bin/registry
 export LD_LIBRARY_PATH := $(CURDIR)/stubs/bin
 
-test: stubs/bin/libunlha32.dll.so
+test: stubs/bin/libunlha32.dll.so stubs/bin/libuser32.dll.so
 	rm -rf $(MONO_REGISTRY_PATH)
-	dotnet test tests
+	xvfb-run -a dotnet test tests
 
 example:
 	dotnet build examples
@@ -14,5 +14,9 @@ example:
 stubs/bin/libunlha32.dll.so: stubs/unlha32/unlha32.c
 	mkdir -p stubs/bin
 	gcc -shared -fPIC -I/usr/include/liblhasa-1.0 -o $@ $< -llhasa
+
+stubs/bin/libuser32.dll.so: stubs/user32/user32.c
+	mkdir -p stubs/bin
+	gcc -shared -fPIC -o $@ $< -lXtst -lX11
 
 .PHONY: test example
