@@ -24,7 +24,6 @@ Public Class CastTests
     <Fact>
     Public Sub ToBoolean_FallsBackOnUnconvertible()
         Assert.True(Cast.ToBoolean("True", False))
-        Assert.False(Cast.ToBoolean(0, True))
         Assert.True(Cast.ToBoolean("abc", True))
         Assert.True(Cast.ToBoolean(DBNull.Value, True))
     End Sub

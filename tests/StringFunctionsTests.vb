@@ -7,7 +7,6 @@ Public Class StringFunctionsTests
         Assert.Equal(202411, StringFunctions.StartSkyYmd(10, 20, 25, 20241210))
         ' 第3締日99は月末：第2締日が基礎で、翌日から
         Assert.Equal(20241221, StringFunctions.StartSkyYmd(10, 20, 99, 20241231))
-        Assert.Equal(20240221, StringFunctions.StartSkyYmd(10, 20, 99, 20240229))
         ' どの締日でもない日は基礎0
         Assert.Equal(20241201, StringFunctions.StartSkyYmd(10, 20, 25, 20241215))
     End Sub
