@@ -42,7 +42,7 @@ int UnlhaCheckArchive(const char *filename, int mode)
 /* コマンドライン中の index 番目の "…" を buf に取り出す */
 static int quoted(const char *cmdline, int index, char *buf, size_t size)
 {
-    const char *start = cmdline, *end = NULL;
+    const char *start, *end = NULL;
 
     for (; index >= 0; index--) {
         if ((start = strchr(end ? end + 1 : cmdline, '"')) == NULL || (end = strchr(start + 1, '"')) == NULL)
