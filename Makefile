@@ -5,6 +5,7 @@ export LD_LIBRARY_PATH := $(CURDIR)/stubs/bin
 
 test: stubs/bin/libunlha32.dll.so stubs/bin/libuser32.dll.so
 	rm -rf $(MONO_REGISTRY_PATH)
+	dotnet build examples
 	xvfb-run -a dotnet test tests
 
 example:
