@@ -94,6 +94,8 @@ Public Class Archiver
 
                 res = UnlhaExtract(0, String.Format("x:{0} {1} -y", """" & sourceFile & """", """" & targetDirectory & """"), Nothing, Nothing)
                 '第2引数の頭に付けている x は解凍、v は一覧表示、d は削除
+                '0以外は解凍の失敗
+                If res <> 0 Then Return False
 
             Catch ex As Exception
                 Throw ex

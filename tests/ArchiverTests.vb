@@ -53,6 +53,19 @@ Public Class ArchiverTests
     End Sub
 
     <Fact>
+    Public Sub Extract_ReturnsFalseWhenDataIsBroken()
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), "lha" & Guid.NewGuid().ToString("N"))
+        Dim strPath As String = Path.Combine(strDir, "broken.lzh")
+        Directory.CreateDirectory(strDir)
+        MakeArchive(strPath, New Dictionary(Of String, String) From {{"a.txt", "hello"}})
+        Dim bytArchive() As Byte = File.ReadAllBytes(strPath)
+        bytArchive(bytArchive.Length - 2) = AscW("X"c)                 'データを壊してCRCを合わなくする
+        File.WriteAllBytes(strPath, bytArchive)
+
+        Assert.False(Archiver.UnLha.Extract(strPath, Path.Combine(strDir, "out")))
+    End Sub
+
+    <Fact>
     Public Sub Extract_RejectsFileThatIsNotLha()
         Dim strPath As String = Path.GetTempFileName()
         File.WriteAllText(strPath, "not an archive")
