@@ -246,7 +246,7 @@ Public Class StringFunctions
     ''' <param name="intSime2">四半期②</param>
     ''' <param name="intSime3">四半期③</param>
     ''' <param name="intSkyymd">スキャン年月日</param>
-    ''' <returns>対象開始年月</returns>
+    ''' <returns>対象開始年月日</returns>
     Public Shared Function StartSkyYmd(ByVal intSime1 As Integer, _
                                        ByVal intSime2 As Integer, _
                                        ByVal intSime3 As Integer, _
@@ -309,8 +309,8 @@ Public Class StringFunctions
             Else
                 '対象期間=基礎月-1＊年月日
                 intTaisyoStart = _
-                CInt(Format(DateAdd(DateInterval.Month, -1, _
-                CDate(intMatuznnngt.ToString("0000/00") & "/" & (intBasestm + 1).ToString)), "yyyyMM"))
+                CInt(Format(DateAdd(DateInterval.Day, intBasestm, DateAdd(DateInterval.Month, -1, _
+                CDate(intMatuznnngt.ToString("0000/00") & "/01"))), "yyyyMMdd"))
 
             End If
 
