@@ -25,7 +25,7 @@ Public Class Csv
                                         Optional ByVal bolDoubleQuotationFlg As Boolean = False, _
                                         Optional ByVal bolTrimFlg As Boolean = False) As Boolean
 
-        Dim objSw As StreamWriter
+        Dim objSw As StreamWriter = Nothing
         Dim objEnc As Encoding = Encoding.GetEncoding("shift-jis")
         Dim varItem As Object
         Dim strLineData As String = String.Empty
@@ -73,7 +73,7 @@ Public Class Csv
 
                     For Each varItem In varFields
 
-                        varItem = Cast.ToString(varItem, String.Empty)
+                        varItem = Convert.ToString(varItem)
 
                         If bolTrimFlg = False Then
                             '入力された空白を許可するをチェックしていない場合
@@ -84,9 +84,11 @@ Public Class Csv
                             '二つ目以降なら前にカンマを挿入
                             strLineData &= ","
                         End If
-                        'カンマが含まれている場合
-                        If InStr(Trim(CStr(varItem)), ",") <= 0 Then
-                            '文字列にカンマが含まれていなければ
+                        'ダブルクォーテーションは重ねる
+                        varItem = Replace(CStr(varItem), """", """""")
+                        'カンマ・ダブルクォーテーション・改行が含まれている場合
+                        If CStr(varItem).IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then
+                            '文字列にカンマ・ダブルクォーテーション・改行が含まれていなければ
                             If bolDoubleQuotationFlg = False Then
 
                                 strLineData &= varItem
@@ -129,6 +131,8 @@ Public Class Csv
 
         Catch ex As Exception
             Throw ex
+        Finally
+            If objSw IsNot Nothing Then objSw.Close()
         End Try
     End Function
 

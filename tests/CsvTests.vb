@@ -4,18 +4,21 @@ Imports System.Text
 Public Class CsvTests
 
     Private Shared ReadOnly objSjis As Encoding = Encoding.GetEncoding("shift-jis")
+    'ダブルクォーテーションと改行を含む行は囲み、ダブルクォーテーションを重ねる
+    Private Const strQuoted As String = """say """"hi"""""",""1" & vbLf & "2"""
 
     ''' <summary>
-    ''' 2行の表を書き出し、Shift-JISのバイト列として読み戻す
+    ''' 3行の表を書き出し、Shift-JISのバイト列として読み戻す
     ''' </summary>
-    Private Shared Function WriteAndRead(ByVal bolDoubleQuotationFlg As Boolean) As Byte()
+    Private Shared Function WriteAndRead(ByVal bolDoubleQuotationFlg As Boolean, Optional ByVal bolTrimFlg As Boolean = False) As Byte()
         Dim objTable As New DataTable()
         Dim strDir As String = Path.Combine(Path.GetTempPath(), "csv" & Guid.NewGuid().ToString("N"))
         objTable.Columns.Add("Name")
         objTable.Columns.Add("Note")
         objTable.Rows.Add("日本", "a,b")
         objTable.Rows.Add(" x ", "y")
-        Assert.True(Csv.WriteCSVFile(strDir, "out.csv", objTable, "名前,備考", True, bolDoubleQuotationFlg))
+        objTable.Rows.Add("say ""hi""", "1" & vbLf & "2")
+        Assert.True(Csv.WriteCSVFile(strDir, "out.csv", objTable, "名前,備考", True, bolDoubleQuotationFlg, bolTrimFlg))
         Return File.ReadAllBytes(Path.Combine(strDir, "out.csv"))
     End Function
 
@@ -25,12 +28,17 @@ Public Class CsvTests
 
     <Fact>
     Public Sub WriteCSVFile_WritesShiftJisWithHeader()
-        Assert.Equal(Lines("名前,備考", "日本,""a,b""", "x,y"), WriteAndRead(False))
+        Assert.Equal(Lines("名前,備考", "日本,""a,b""", "x,y", strQuoted), WriteAndRead(False))
+    End Sub
+
+    <Fact>
+    Public Sub WriteCSVFile_KeepsBlanksWhenAsked()
+        Assert.Equal(Lines("名前,備考", "日本,""a,b""", " x ,y", strQuoted), WriteAndRead(False, True))
     End Sub
 
     <Fact>
     Public Sub WriteCSVFile_QuotesEveryFieldWhenAsked()
-        Assert.Equal(Lines("名前,備考", """日本"",""a,b""", """x"",""y"""), WriteAndRead(True))
+        Assert.Equal(Lines("名前,備考", """日本"",""a,b""", """x"",""y""", strQuoted), WriteAndRead(True))
     End Sub
 
     <Fact>
