@@ -22,8 +22,11 @@ Public Class Registry
             ' reaches the caller.
             registrykey = Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\" & strCreateSubKey)
             If Not registrykey Is Nothing Then
-                registrykey.SetValue(strName, objValue, valueKind)
-                registrykey.Close()
+                Try
+                    registrykey.SetValue(strName, objValue, valueKind)
+                Finally
+                    registrykey.Close()
+                End Try
             End If
         Catch ex As Exception
             Throw ex
@@ -41,9 +44,9 @@ Public Class Registry
         Dim obj As Object = Nothing
         Try
             Dim registrykey As Win32.RegistryKey
-            ' Reading also goes through CreateSubKey, so looking up a missing key creates it empty
-            ' and then returns Nothing for the value.
-            registrykey = Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\" & strCreateSubKey, Win32.RegistryKeyPermissionCheck.Default)
+            ' Reading opens the key read-only, so it needs no write rights; a missing key gives
+            ' Nothing for the value.
+            registrykey = Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\" & strCreateSubKey)
 
             If Not registrykey Is Nothing Then
                 obj = registrykey.GetValue(strName)
