@@ -128,8 +128,8 @@ Public Class Tcp
         Finally
             If tcpStream IsNot Nothing Then tcpStream.Close()
             tcpStream = Nothing
-            ' The stream is closed first. The client is closed only while still connected.
-            If objTcpClient IsNot Nothing AndAlso objTcpClient.Connected Then objTcpClient.Close()
+            ' The stream is closed first, then the client, connected or not.
+            If objTcpClient IsNot Nothing Then objTcpClient.Close()
             objTcpClient = Nothing
 
         End Try

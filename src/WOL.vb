@@ -10,16 +10,22 @@ Public Class WOL
 
 	Public Shared Sub Send(ByVal IpBroadcast As IPAddress, ByVal sMac As String, ByVal Port As Integer)
 		Dim Client As UdpClient = New UdpClient()
-		Dim bytes As Byte() = GetMagicPacket(sMac)
-		Client.Send(bytes, bytes.Length, New IPEndPoint(IpBroadcast, Port))
-        Client.Close()
+		Try
+			Dim bytes As Byte() = GetMagicPacket(sMac)
+			Client.Send(bytes, bytes.Length, New IPEndPoint(IpBroadcast, Port))
+		Finally
+			Client.Close()
+		End Try
 	End Sub
 
     Public Shared Sub Send(ByVal sHost As String, ByVal sMac As String, ByVal Port As Integer)
         Dim Client As UdpClient = New UdpClient()
-        Dim bytes As Byte() = GetMagicPacket(sMac)
-        Client.Send(bytes, bytes.Length, sHost, Port)
-        Client.Close()
+        Try
+            Dim bytes As Byte() = GetMagicPacket(sMac)
+            Client.Send(bytes, bytes.Length, sHost, Port)
+        Finally
+            Client.Close()
+        End Try
     End Sub
 
 	''' <summary>
