@@ -39,7 +39,7 @@ Public Class Archiver
         '*  History      :01/25/1996
         '************************************************************************/
         <DllImport("unlha32.dll")> _
-    Private Shared Function UnlhaCheckArchive(ByVal p0 As String, ByVal p1 As Integer) As Boolean
+    Private Shared Function UnlhaCheckArchive(ByVal pszFilename As String, ByVal nMode As Integer) As Boolean
         End Function
 
         '/************************************************************************
@@ -54,7 +54,7 @@ Public Class Archiver
         '*  Return value : 成功したときは 0 が返ります
         '************************************************************************/
         <DllImport("unlha32.dll", EntryPoint:="Unlha")> _
-         Private Shared Function UnlhaExtract(ByVal p0 As Integer, ByVal p1 As String, ByVal p2 As String, ByVal p3 As Integer) As Integer
+         Private Shared Function UnlhaExtract(ByVal hwnd As Integer, ByVal pszCmdLine As String, ByVal pszOutput As String, ByVal cchSize As Integer) As Integer
         End Function
 
 
