@@ -137,8 +137,6 @@ Public Class StringFunctions
         Dim intjisLength As Integer                                                             '文字列のバイト数
         Dim bytjis() As Byte                                                                    '文字のbyte配列
 
-        Dim intWK01 As Integer     '関数でキャストすると値が変わるので 変数に値を持って計算を行う。
-
         'SJISのEncodingオブジェクト取得
         With System.Text.Encoding.GetEncoding(StringTable.z(-363916108))
 
@@ -161,8 +159,6 @@ Public Class StringFunctions
                 bytjis = .GetBytes(strMoji)                                                      'byte取得
                 ' intStart is 1-based here, unlike SubstringB, which is 0-based.
                 strRetValue = .GetString(bytjis, intStart - 1, intLength)                       '文字整形
-
-                intWK01 = .GetByteCount(strRetValue)
 
                 Return strRetValue
 
@@ -305,7 +301,7 @@ Public Class StringFunctions
         If intBasestm >= intMatuzymd Then
             '基礎期数が99の時は翌月（40期）
             If intBasestm = 99 Then
-                intTaisyoStart = CInt(CStr(intMatuznnngt) & "9999")
+                intTaisyoStart = CInt(intMatuznnngt & "9999")
             Else
                 '対象期間=基礎月-1＊年月日
                 intTaisyoStart = _
@@ -318,7 +314,7 @@ Public Class StringFunctions
             '上記以外の場合
         Else
             '対象開始年月日=売上年月＊基礎月＋1
-            intTaisyoStart = CInt(CStr(intMatuznnngt) & Format(intBasestm + 1, "00"))
+            intTaisyoStart = CInt(intMatuznnngt & Format(intBasestm + 1, "00"))
         End If
 
         ' When the base day is below the scan day, the result is the year-month followed by base
