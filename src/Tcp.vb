@@ -82,7 +82,6 @@ Public Class Tcp
             '--------------------------------------------------------------------------------
 
             '指定したバッファの要素にストリームにデータをシーケンスで書き込む----------------
-            objTcpClient.GetStream()
             ' Raw bytes are sent with no length prefix or terminator. The receiver must find the
             ' end of the message another way. Both sides must use the same strTcpKey, and an empty
             ' key sends plain text.
@@ -95,7 +94,7 @@ Public Class Tcp
             If bolReciveWait Then
                 ' Polls every 500 ms for 0 to timeout*2, so a 10-second timeout gives 21 polls,
                 ' about 10.5 seconds at most.
-                For intCnt = 0 To CInt(intReciveWaitTimeOut * 2)
+                For intCnt = 0 To intReciveWaitTimeOut * 2
                     If objTcpClient.Available > 0 Then
                         Exit For
                     Else
