@@ -118,8 +118,6 @@ Public Class Csv
                 'ファイルに出力
                 objSw.Flush()
 
-                objSw.Close()
-
             Else
                 Throw New Exception("CSVファイルの作成対象となるデータが存在しませんでした。")
 
