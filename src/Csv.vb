@@ -85,7 +85,7 @@ Public Class Csv
                             strLineData &= ","
                         End If
                         'ダブルクォーテーションは重ねる
-                        varItem = Replace(CStr(varItem), """", """""")
+                        varItem = CStr(varItem).Replace("""", """""")
                         'カンマ・ダブルクォーテーション・改行が含まれている場合
                         If CStr(varItem).IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then
                             '文字列にカンマ・ダブルクォーテーション・改行が含まれていなければ

@@ -16,7 +16,7 @@ Public Class CsvTests
         objTable.Columns.Add("Name")
         objTable.Columns.Add("Note")
         objTable.Rows.Add("日本", "a,b")
-        objTable.Rows.Add(" x ", "y")
+        objTable.Rows.Add(" x ", DBNull.Value)
         objTable.Rows.Add("say ""hi""", "1" & vbLf & "2")
         Assert.True(Csv.WriteCSVFile(strDir, "out.csv", objTable, "名前,備考", True, bolDoubleQuotationFlg, bolTrimFlg))
         Return File.ReadAllBytes(Path.Combine(strDir, "out.csv"))
@@ -28,17 +28,17 @@ Public Class CsvTests
 
     <Fact>
     Public Sub WriteCSVFile_WritesShiftJisWithHeader()
-        Assert.Equal(Lines("名前,備考", "日本,""a,b""", "x,y", strQuoted), WriteAndRead(False))
+        Assert.Equal(Lines("名前,備考", "日本,""a,b""", "x,", strQuoted), WriteAndRead(False))
     End Sub
 
     <Fact>
     Public Sub WriteCSVFile_KeepsBlanksWhenAsked()
-        Assert.Equal(Lines("名前,備考", "日本,""a,b""", " x ,y", strQuoted), WriteAndRead(False, True))
+        Assert.Equal(Lines("名前,備考", "日本,""a,b""", " x ,", strQuoted), WriteAndRead(False, True))
     End Sub
 
     <Fact>
     Public Sub WriteCSVFile_QuotesEveryFieldWhenAsked()
-        Assert.Equal(Lines("名前,備考", """日本"",""a,b""", """x"",""y""", strQuoted), WriteAndRead(True))
+        Assert.Equal(Lines("名前,備考", """日本"",""a,b""", """x"",""""", strQuoted), WriteAndRead(True))
     End Sub
 
     <Fact>
